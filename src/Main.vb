@@ -244,6 +244,7 @@ Public Class Main
                 Else
                     If RecurseNode.Nodes.Count > 0 Then
                         SaveNode = RecurseTree(RecurseNode, find)
+                        If Not SaveNode Is Nothing Then Exit While
                     End If
                 End If
             End While
@@ -490,32 +491,32 @@ Public Class Main
                         ' Candidate images are tried in a fixed order: folder.jpg, front.jpg,
                         ' cover.jpg, then the first *.jpg in the folder. The first one found is
                         ' used and the rest are ignored.
-                        If System.IO.File.Exists(AlbumPath & "\folder.jpg") Then
+                        If System.IO.File.Exists(Combine(AlbumPath, "folder.jpg")) Then
                             Try
                                 If CheckBox_ShowArt.Checked Then
-                                    PictureBox1.Image = Image.FromFile(AlbumPath & "\folder.jpg")
+                                    PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "folder.jpg"))
                                 End If
-                                myArtwork.SetArtworkFromFile(AlbumPath & "\folder.jpg")
+                                myArtwork.SetArtworkFromFile(Combine(AlbumPath, "folder.jpg"))
                                 overwritedArtworks = overwritedArtworks + 1
                             Catch ex As Exception
 
                             End Try
-                        ElseIf System.IO.File.Exists(AlbumPath & "\front.jpg") Then
+                        ElseIf System.IO.File.Exists(Combine(AlbumPath, "front.jpg")) Then
                             Try
                                 If CheckBox_ShowArt.Checked Then
-                                    PictureBox1.Image = Image.FromFile(AlbumPath & "\front.jpg")
+                                    PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "front.jpg"))
                                 End If
-                                myArtwork.SetArtworkFromFile(AlbumPath & "\front.jpg")
+                                myArtwork.SetArtworkFromFile(Combine(AlbumPath, "front.jpg"))
                                 overwritedArtworks = overwritedArtworks + 1
                             Catch ex As Exception
 
                             End Try
-                        ElseIf System.IO.File.Exists(AlbumPath & "\cover.jpg") Then
+                        ElseIf System.IO.File.Exists(Combine(AlbumPath, "cover.jpg")) Then
                             Try
                                 If CheckBox_ShowArt.Checked Then
-                                    PictureBox1.Image = Image.FromFile(AlbumPath & "\cover.jpg")
+                                    PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "cover.jpg"))
                                 End If
-                                myArtwork.SetArtworkFromFile(AlbumPath & "\cover.jpg")
+                                myArtwork.SetArtworkFromFile(Combine(AlbumPath, "cover.jpg"))
                                 overwritedArtworks = overwritedArtworks + 1
                             Catch ex As Exception
 
@@ -561,32 +562,32 @@ Public Class Main
                     ' artwork because the track has none.
                     Dim AlbumPath As String = System.IO.Path.GetDirectoryName(curTrack.Location)
                     Dim files() As String
-                    If System.IO.File.Exists(AlbumPath & "\folder.jpg") Then
+                    If System.IO.File.Exists(Combine(AlbumPath, "folder.jpg")) Then
                         Try
                             If CheckBox_ShowArt.Checked Then
-                                PictureBox1.Image = Image.FromFile(AlbumPath & "\folder.jpg")
+                                PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "folder.jpg"))
                             End If
-                            curTrack.AddArtworkFromFile(AlbumPath & "\folder.jpg")
+                            curTrack.AddArtworkFromFile(Combine(AlbumPath, "folder.jpg"))
                             addedArtworks = addedArtworks + 1
                         Catch ex As Exception
 
                         End Try
-                    ElseIf System.IO.File.Exists(AlbumPath & "\front.jpg") Then
+                    ElseIf System.IO.File.Exists(Combine(AlbumPath, "front.jpg")) Then
                         Try
                             If CheckBox_ShowArt.Checked Then
-                                PictureBox1.Image = Image.FromFile(AlbumPath & "\front.jpg")
+                                PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "front.jpg"))
                             End If
-                            curTrack.AddArtworkFromFile(AlbumPath & "\front.jpg")
+                            curTrack.AddArtworkFromFile(Combine(AlbumPath, "front.jpg"))
                             addedArtworks = addedArtworks + 1
                         Catch ex As Exception
 
                         End Try
-                    ElseIf System.IO.File.Exists(AlbumPath & "\cover.jpg") Then
+                    ElseIf System.IO.File.Exists(Combine(AlbumPath, "cover.jpg")) Then
                         Try
                             If CheckBox_ShowArt.Checked Then
-                                PictureBox1.Image = Image.FromFile(AlbumPath & "\cover.jpg")
+                                PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "cover.jpg"))
                             End If
-                            curTrack.AddArtworkFromFile(AlbumPath & "\cover.jpg")
+                            curTrack.AddArtworkFromFile(Combine(AlbumPath, "cover.jpg"))
                             addedArtworks = addedArtworks + 1
                         Catch ex As Exception
 
