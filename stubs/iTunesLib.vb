@@ -75,7 +75,7 @@ Namespace iTunesLib
             element.SetAttribute("kind", "User")
             LibrarySource.Element.AppendChild(element)
             Save()
-            Return Playlist(CStr(id + 1))
+            Return Playlist(element)
         End Function
 
         ''' <summary>Ends the stand-in's work, as closing iTunes would; the library is saved already.</summary>
@@ -94,12 +94,14 @@ Namespace iTunesLib
 
         Friend Function Playlist(ByVal id As String) As IITPlaylist
             For Each element As XmlElement In Doc.GetElementsByTagName("playlist")
-                If element.GetAttribute("id") = id Then
-                    If element.GetAttribute("kind") = "Library" Then Return New IITLibraryPlaylist(Me, element)
-                    Return New IITUserPlaylist(Me, element)
-                End If
+                If element.GetAttribute("id") = id Then Return Playlist(element)
             Next
             Return Nothing
+        End Function
+
+        Friend Function Playlist(ByVal element As XmlElement) As IITPlaylist
+            If element.GetAttribute("kind") = "Library" Then Return New IITLibraryPlaylist(Me, element)
+            Return New IITUserPlaylist(Me, element)
         End Function
 
         Friend Function Track(ByVal id As String) As IITTrack
@@ -202,7 +204,7 @@ Namespace iTunesLib
 
         Public ReadOnly Property Item(ByVal index As Integer) As IITPlaylist
             Get
-                Return App.Playlist(ElementAt(index).GetAttribute("id"))
+                Return App.Playlist(ElementAt(index))
             End Get
         End Property
 
