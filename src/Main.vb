@@ -442,18 +442,18 @@ Public Class Main
             ' stay valid.
             curTrack = playlist.Tracks.Item(numTracks)
 
+            If curTrack Is Nothing Then
+                MsgBox("Failed to load track.")
+                ProcessingFlag = 0
+                Button_Proc.Invoke(New MethodInvoker(Sub() Button_Proc.Text = "Start"))
+                Exit Sub
+            End If
+
             ' These fields are written on the worker thread and read by ProgressChanged on the UI
             ' thread to fill the track info labels.
             currAlbumInfo = curTrack.Album
             currArtistInfo = curTrack.Artist
             currTitleInfo = curTrack.Name
-
-            If curTrack Is Nothing Then
-                MsgBox("Failed to load track.")
-                ProcessingFlag = 0
-                Button_Proc.Text = "Start"
-                Exit Sub
-            End If
 
             ' A file track with an empty location is treated as dead: its file is gone. Only these
             ' tracks are counted in deadTracks.
@@ -494,7 +494,7 @@ Public Class Main
                         If System.IO.File.Exists(Combine(AlbumPath, "folder.jpg")) Then
                             Try
                                 If CheckBox_ShowArt.Checked Then
-                                    PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "folder.jpg"))
+                                    PictureBox1.Invoke(New MethodInvoker(Sub() PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "folder.jpg"))))
                                 End If
                                 myArtwork.SetArtworkFromFile(Combine(AlbumPath, "folder.jpg"))
                                 overwritedArtworks = overwritedArtworks + 1
@@ -504,7 +504,7 @@ Public Class Main
                         ElseIf System.IO.File.Exists(Combine(AlbumPath, "front.jpg")) Then
                             Try
                                 If CheckBox_ShowArt.Checked Then
-                                    PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "front.jpg"))
+                                    PictureBox1.Invoke(New MethodInvoker(Sub() PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "front.jpg"))))
                                 End If
                                 myArtwork.SetArtworkFromFile(Combine(AlbumPath, "front.jpg"))
                                 overwritedArtworks = overwritedArtworks + 1
@@ -514,7 +514,7 @@ Public Class Main
                         ElseIf System.IO.File.Exists(Combine(AlbumPath, "cover.jpg")) Then
                             Try
                                 If CheckBox_ShowArt.Checked Then
-                                    PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "cover.jpg"))
+                                    PictureBox1.Invoke(New MethodInvoker(Sub() PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "cover.jpg"))))
                                 End If
                                 myArtwork.SetArtworkFromFile(Combine(AlbumPath, "cover.jpg"))
                                 overwritedArtworks = overwritedArtworks + 1
@@ -528,7 +528,7 @@ Public Class Main
                             If files.Length > 0 Then
                                 Try
                                     If CheckBox_ShowArt.Checked Then
-                                        PictureBox1.Image = Image.FromFile(files(0))
+                                        PictureBox1.Invoke(New MethodInvoker(Sub() PictureBox1.Image = Image.FromFile(files(0))))
                                     End If
                                     myArtwork.SetArtworkFromFile(files(0))
                                     overwritedArtworks = overwritedArtworks + 1
@@ -546,7 +546,7 @@ Public Class Main
                                 myArtwork.SaveArtworkToFile(GetAppPath() & "tmp.jpg")
                                 Dim files1 As New System.IO.FileStream(GetAppPath() & "tmp.jpg", IO.FileMode.Open, IO.FileAccess.Read)
                                 Try
-                                    PictureBox1.Image = Image.FromStream(files1)
+                                    PictureBox1.Invoke(New MethodInvoker(Sub() PictureBox1.Image = New Bitmap(Image.FromStream(files1))))
                                     files1.Close()
                                 Catch ex As Exception
                                     files1.Close()
@@ -565,7 +565,7 @@ Public Class Main
                     If System.IO.File.Exists(Combine(AlbumPath, "folder.jpg")) Then
                         Try
                             If CheckBox_ShowArt.Checked Then
-                                PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "folder.jpg"))
+                                PictureBox1.Invoke(New MethodInvoker(Sub() PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "folder.jpg"))))
                             End If
                             curTrack.AddArtworkFromFile(Combine(AlbumPath, "folder.jpg"))
                             addedArtworks = addedArtworks + 1
@@ -575,7 +575,7 @@ Public Class Main
                     ElseIf System.IO.File.Exists(Combine(AlbumPath, "front.jpg")) Then
                         Try
                             If CheckBox_ShowArt.Checked Then
-                                PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "front.jpg"))
+                                PictureBox1.Invoke(New MethodInvoker(Sub() PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "front.jpg"))))
                             End If
                             curTrack.AddArtworkFromFile(Combine(AlbumPath, "front.jpg"))
                             addedArtworks = addedArtworks + 1
@@ -585,7 +585,7 @@ Public Class Main
                     ElseIf System.IO.File.Exists(Combine(AlbumPath, "cover.jpg")) Then
                         Try
                             If CheckBox_ShowArt.Checked Then
-                                PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "cover.jpg"))
+                                PictureBox1.Invoke(New MethodInvoker(Sub() PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "cover.jpg"))))
                             End If
                             curTrack.AddArtworkFromFile(Combine(AlbumPath, "cover.jpg"))
                             addedArtworks = addedArtworks + 1
@@ -597,7 +597,7 @@ Public Class Main
                         If files.Length > 0 Then
                             Try
                                 If CheckBox_ShowArt.Checked Then
-                                    PictureBox1.Image = Image.FromFile(files(0))
+                                    PictureBox1.Invoke(New MethodInvoker(Sub() PictureBox1.Image = Image.FromFile(files(0))))
                                 End If
                                 curTrack.AddArtworkFromFile(files(0))
                                 addedArtworks = addedArtworks + 1

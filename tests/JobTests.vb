@@ -244,6 +244,8 @@ Public Class JobTests
     ' ---- the form ----
 
     Private Sub Open()
+        ' The worker may touch the form only through Invoke; this makes any other touch throw.
+        Control.CheckForIllegalCrossThreadCalls = True
         Form = New Main
         Closer.Start()
         Form.Show()
