@@ -382,6 +382,9 @@ Public Class Main
                 If Not playlist Is Nothing Then
                     'playlist selected, start count and do the processing
                     BackgroundWorker1.RunWorkerAsync(playlist)
+                Else
+                    ProcessingFlag = 0
+                    Button_Proc.Text = "Start"
                 End If
             Else
                 MsgBox("Please select Playlist.")
@@ -570,7 +573,8 @@ Public Class Main
                             curTrack.AddArtworkFromFile(Combine(AlbumPath, "folder.jpg"))
                             addedArtworks = addedArtworks + 1
                         Catch ex As Exception
-
+                            missingArtworkTracks(missingAtrworks) = curTrack
+                            missingAtrworks = missingAtrworks + 1
                         End Try
                     ElseIf System.IO.File.Exists(Combine(AlbumPath, "front.jpg")) Then
                         Try
@@ -580,7 +584,8 @@ Public Class Main
                             curTrack.AddArtworkFromFile(Combine(AlbumPath, "front.jpg"))
                             addedArtworks = addedArtworks + 1
                         Catch ex As Exception
-
+                            missingArtworkTracks(missingAtrworks) = curTrack
+                            missingAtrworks = missingAtrworks + 1
                         End Try
                     ElseIf System.IO.File.Exists(Combine(AlbumPath, "cover.jpg")) Then
                         Try
@@ -590,7 +595,8 @@ Public Class Main
                             curTrack.AddArtworkFromFile(Combine(AlbumPath, "cover.jpg"))
                             addedArtworks = addedArtworks + 1
                         Catch ex As Exception
-
+                            missingArtworkTracks(missingAtrworks) = curTrack
+                            missingAtrworks = missingAtrworks + 1
                         End Try
                     Else
                         files = System.IO.Directory.GetFiles(AlbumPath, "*.jpg")
@@ -602,7 +608,8 @@ Public Class Main
                                 curTrack.AddArtworkFromFile(files(0))
                                 addedArtworks = addedArtworks + 1
                             Catch ex As Exception
-
+                                missingArtworkTracks(missingAtrworks) = curTrack
+                                missingAtrworks = missingAtrworks + 1
                             End Try
                         Else
                             ' missingAtrworks is both the count and the next free slot, so slots
@@ -674,7 +681,8 @@ Public Class Main
         strMessage = strMessage & addedArtworks & " added" & vbCrLf
         strMessage = strMessage & "======================" & vbCrLf
         strMessage = strMessage & missingAtrworks & " missing artworks" & vbCrLf
-        If (CheckBox_creatplaylist.Checked And (missingAtrworks > 0)) Then
+        If Not e.Error Is Nothing Then strMessage = strMessage & e.Error.Message & vbCrLf
+        If (CheckBox_creatplaylist.Checked And (missingAtrworks > 0)) And Not e.Cancelled And e.Error Is Nothing Then
             strMessage = strMessage & " Playlist created."
         End If
 
