@@ -328,11 +328,11 @@ Public Class Main
 
 
     Public deadTracks As Integer
-    Public deleatedTracks As Integer
+    Public deletedTracks As Integer
     Public addedArtworks As Integer
     Public existedArtworks As Integer
-    Public overwritedArtworks As Integer
-    Public missingAtrworks As Integer
+    Public overwrittenArtworks As Integer
+    Public missingArtworks As Integer
     Public numTracks As Integer
     Public TotalTracks As Integer
     Public currAlbumInfo As String
@@ -351,11 +351,11 @@ Public Class Main
             ProcessingFlag = 1
             Button_Proc.Text = "Cancel"
             deadTracks = 0
-            deleatedTracks = 0
+            deletedTracks = 0
             addedArtworks = 0
             existedArtworks = 0
-            overwritedArtworks = 0
-            missingAtrworks = 0
+            overwrittenArtworks = 0
+            missingArtworks = 0
             numTracks = 0
             TotalTracks = 0
 
@@ -470,7 +470,7 @@ Public Class Main
                         curTrack.Delete()
                         ' This count rises only when Delete returns without error. A track that
                         ' fails to delete is still counted as dead but not as deleted.
-                        deleatedTracks = deleatedTracks + 1
+                        deletedTracks = deletedTracks + 1
                     Catch ex As Exception
 
                     End Try
@@ -500,7 +500,7 @@ Public Class Main
                                     PictureBox1.Invoke(New MethodInvoker(Sub() PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "folder.jpg"))))
                                 End If
                                 myArtwork.SetArtworkFromFile(Combine(AlbumPath, "folder.jpg"))
-                                overwritedArtworks = overwritedArtworks + 1
+                                overwrittenArtworks = overwrittenArtworks + 1
                             Catch ex As Exception
 
                             End Try
@@ -510,7 +510,7 @@ Public Class Main
                                     PictureBox1.Invoke(New MethodInvoker(Sub() PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "front.jpg"))))
                                 End If
                                 myArtwork.SetArtworkFromFile(Combine(AlbumPath, "front.jpg"))
-                                overwritedArtworks = overwritedArtworks + 1
+                                overwrittenArtworks = overwrittenArtworks + 1
                             Catch ex As Exception
 
                             End Try
@@ -520,7 +520,7 @@ Public Class Main
                                     PictureBox1.Invoke(New MethodInvoker(Sub() PictureBox1.Image = Image.FromFile(Combine(AlbumPath, "cover.jpg"))))
                                 End If
                                 myArtwork.SetArtworkFromFile(Combine(AlbumPath, "cover.jpg"))
-                                overwritedArtworks = overwritedArtworks + 1
+                                overwrittenArtworks = overwrittenArtworks + 1
                             Catch ex As Exception
 
                             End Try
@@ -534,7 +534,7 @@ Public Class Main
                                         PictureBox1.Invoke(New MethodInvoker(Sub() PictureBox1.Image = Image.FromFile(files(0))))
                                     End If
                                     myArtwork.SetArtworkFromFile(files(0))
-                                    overwritedArtworks = overwritedArtworks + 1
+                                    overwrittenArtworks = overwrittenArtworks + 1
                                 Catch ex As Exception
 
                                 End Try
@@ -573,8 +573,8 @@ Public Class Main
                             curTrack.AddArtworkFromFile(Combine(AlbumPath, "folder.jpg"))
                             addedArtworks = addedArtworks + 1
                         Catch ex As Exception
-                            missingArtworkTracks(missingAtrworks) = curTrack
-                            missingAtrworks = missingAtrworks + 1
+                            missingArtworkTracks(missingArtworks) = curTrack
+                            missingArtworks = missingArtworks + 1
                         End Try
                     ElseIf System.IO.File.Exists(Combine(AlbumPath, "front.jpg")) Then
                         Try
@@ -584,8 +584,8 @@ Public Class Main
                             curTrack.AddArtworkFromFile(Combine(AlbumPath, "front.jpg"))
                             addedArtworks = addedArtworks + 1
                         Catch ex As Exception
-                            missingArtworkTracks(missingAtrworks) = curTrack
-                            missingAtrworks = missingAtrworks + 1
+                            missingArtworkTracks(missingArtworks) = curTrack
+                            missingArtworks = missingArtworks + 1
                         End Try
                     ElseIf System.IO.File.Exists(Combine(AlbumPath, "cover.jpg")) Then
                         Try
@@ -595,8 +595,8 @@ Public Class Main
                             curTrack.AddArtworkFromFile(Combine(AlbumPath, "cover.jpg"))
                             addedArtworks = addedArtworks + 1
                         Catch ex As Exception
-                            missingArtworkTracks(missingAtrworks) = curTrack
-                            missingAtrworks = missingAtrworks + 1
+                            missingArtworkTracks(missingArtworks) = curTrack
+                            missingArtworks = missingArtworks + 1
                         End Try
                     Else
                         files = System.IO.Directory.GetFiles(AlbumPath, "*.jpg")
@@ -608,14 +608,14 @@ Public Class Main
                                 curTrack.AddArtworkFromFile(files(0))
                                 addedArtworks = addedArtworks + 1
                             Catch ex As Exception
-                                missingArtworkTracks(missingAtrworks) = curTrack
-                                missingAtrworks = missingAtrworks + 1
+                                missingArtworkTracks(missingArtworks) = curTrack
+                                missingArtworks = missingArtworks + 1
                             End Try
                         Else
-                            ' missingAtrworks is both the count and the next free slot, so slots
-                            ' 0..missingAtrworks-1 are always filled.
-                            missingArtworkTracks(missingAtrworks) = curTrack
-                            missingAtrworks = missingAtrworks + 1
+                            ' missingArtworks is both the count and the next free slot, so slots
+                            ' 0..missingArtworks-1 are always filled.
+                            missingArtworkTracks(missingArtworks) = curTrack
+                            missingArtworks = missingArtworks + 1
                         End If
                     End If
                 End If
@@ -633,9 +633,9 @@ Public Class Main
 
         ' The playlist is created only after every track has been visited and at least one lacks
         ' art. A new playlist is made on each run.
-        If (CheckBox_creatplaylist.Checked And (missingAtrworks > 0)) Then
+        If (CheckBox_creatplaylist.Checked And (missingArtworks > 0)) Then
             newPlaylist = iTunesApp.CreatePlaylist("Without Artwork")
-            For i As Integer = 0 To (missingAtrworks - 1)
+            For i As Integer = 0 To (missingArtworks - 1)
                 newPlaylist.AddTrack(missingArtworkTracks(i))
             Next
         End If
@@ -674,15 +674,15 @@ Public Class Main
         strMessage = strMessage & ToolStripStatusLabel_Percentage.Text & " completed." & vbCrLf & vbCrLf
         strMessage = strMessage & "-----dead track------" & vbCrLf
         strMessage = strMessage & deadTracks & " dead tracks" & vbCrLf
-        strMessage = strMessage & deleatedTracks & " deleated tracks" & vbCrLf
+        strMessage = strMessage & deletedTracks & " deleated tracks" & vbCrLf
         strMessage = strMessage & "------artwork--------" & vbCrLf
         strMessage = strMessage & existedArtworks & " existed" & vbCrLf
-        strMessage = strMessage & overwritedArtworks & " overwritten" & vbCrLf
+        strMessage = strMessage & overwrittenArtworks & " overwritten" & vbCrLf
         strMessage = strMessage & addedArtworks & " added" & vbCrLf
         strMessage = strMessage & "======================" & vbCrLf
-        strMessage = strMessage & missingAtrworks & " missing artworks" & vbCrLf
+        strMessage = strMessage & missingArtworks & " missing artworks" & vbCrLf
         If Not e.Error Is Nothing Then strMessage = strMessage & e.Error.Message & vbCrLf
-        If (CheckBox_creatplaylist.Checked And (missingAtrworks > 0)) And Not e.Cancelled And e.Error Is Nothing Then
+        If (CheckBox_creatplaylist.Checked And (missingArtworks > 0)) And Not e.Cancelled And e.Error Is Nothing Then
             strMessage = strMessage & " Playlist created."
         End If
 

@@ -75,7 +75,7 @@ Public Class JobTests
         Start("Library")
 
         Assert.Equal(1, Boxes.Count)
-        Assert.Equal({1, 0, 4, 1}, {Form.deadTracks, Form.deleatedTracks, Form.addedArtworks, Form.missingAtrworks})
+        Assert.Equal({1, 0, 4, 1}, {Form.deadTracks, Form.deletedTracks, Form.addedArtworks, Form.missingArtworks})
         Assert.Equal(File.ReadAllBytes(Path.Combine(Folder, "A", "folder.jpg")), ArtOf("T1"))
         Assert.Equal(File.ReadAllBytes(Path.Combine(Folder, "B", "front.jpg")), ArtOf("T2"))
         Assert.Equal(File.ReadAllBytes(Path.Combine(Folder, "C", "cover.jpg")), ArtOf("T3"))
@@ -88,7 +88,7 @@ Public Class JobTests
         Check("CheckBox_creatplaylist").Checked = True
         Start("Library")
 
-        Assert.Equal({1, 1, 4, 1}, {Form.deadTracks, Form.deleatedTracks, Form.existedArtworks, Form.missingAtrworks})
+        Assert.Equal({1, 1, 4, 1}, {Form.deadTracks, Form.deletedTracks, Form.existedArtworks, Form.missingArtworks})
         Assert.Equal("T1 T2 T3 T4 T5", TrackNames("Library"))
         Assert.Equal("T5", TrackNames("Without Artwork"))
     End Sub
@@ -103,14 +103,14 @@ Public Class JobTests
 
         Start("Library")
 
-        Assert.Equal({1, 0}, {Form.existedArtworks, Form.overwritedArtworks})
+        Assert.Equal({1, 0}, {Form.existedArtworks, Form.overwrittenArtworks})
         Assert.Equal(New Size(5, 3), CType(Form.Controls("PictureBox1"), PictureBox).Image.Size)
         Assert.Equal(art, ArtOf("T1"))
 
         Check("CheckBox_Overwrite").Checked = True
         Start("Library")
 
-        Assert.Equal({1, 1}, {Form.existedArtworks, Form.overwritedArtworks})
+        Assert.Equal({1, 1}, {Form.existedArtworks, Form.overwrittenArtworks})
         Assert.Equal(File.ReadAllBytes(Path.Combine(Folder, "A", "folder.jpg")), ArtOf("T1"))
     End Sub
 
