@@ -99,45 +99,45 @@ Public Class Main
 
     End Sub
 
-    Private Sub LoadPlayLists(ByVal pList As IITSource)
+    Private Sub LoadPlayLists(ByVal source As IITSource)
         Dim i As Integer = 1
         Dim subNode As TreeNode, myNodes As System.Collections.IEnumerator
-        Dim listPlaylist As IITLibraryPlaylist
-        Dim listUserPlaylist As IITPlaylist
-        Dim listUsePlaylist As IITUserPlaylist
+        Dim listLibraryPlaylist As IITLibraryPlaylist
+        Dim listPlaylist As IITPlaylist
+        Dim listUserPlaylist As IITUserPlaylist
         Dim parentNode As TreeNode = Nothing
         If Not COMStateActive Then Exit Sub
-        ToolStripStatusLabel_TrackCountInfo.Text = "Adding " & pList.Name
+        ToolStripStatusLabel_TrackCountInfo.Text = "Adding " & source.Name
         ' AfterSelect is detached while the tree is built. Otherwise every SelectedNode change in
         ' the loop would run the playlist lookup across all sources.
         RemoveHandler tvPlayLists.AfterSelect, AddressOf tvPlayLists_AfterSelect
         ' The collection is 1-based, and its Count is read again on every pass.
-        Do While i <= pList.Playlists.Count
+        Do While i <= source.Playlists.Count
             'iTunes will crash if I don't hold these otherwise local copies and can't work
             ' with playlists reliablily.
-            listUserPlaylist = pList.Playlists.Item(i)
+            listPlaylist = source.Playlists.Item(i)
             parentNode = Nothing
             subNode = Nothing
             ' The library playlist becomes a top-level node with image 1 (the page icon); image 0
             ' is the folder icon.
-            If listUserPlaylist.Kind = ITPlaylistKind.ITPlaylistKindLibrary Then
-                listPlaylist = listUserPlaylist
-                parentNode = New TreeNode(listUserPlaylist.Name)
-                parentNode.Tag = listUserPlaylist.playlistID
+            If listPlaylist.Kind = ITPlaylistKind.ITPlaylistKindLibrary Then
+                listLibraryPlaylist = listPlaylist
+                parentNode = New TreeNode(listPlaylist.Name)
+                parentNode.Tag = listPlaylist.playlistID
                 tvPlayLists.Nodes.Add(parentNode)
                 parentNode.ImageIndex = 1
                 parentNode.SelectedImageIndex = 1
-            ElseIf listUserPlaylist.Kind = ITPlaylistKind.ITPlaylistKindUser Then
-                listUsePlaylist = listUserPlaylist
+            ElseIf listPlaylist.Kind = ITPlaylistKind.ITPlaylistKindUser Then
+                listUserPlaylist = listPlaylist
                 ' Top-level user playlists are added only when they are plain playlists or
                 ' folders. Other special kinds without a parent get no node.
-                If listUsePlaylist.Parent Is Nothing Then
-                    If listUsePlaylist.SpecialKind = ITUserPlaylistSpecialKind.ITUserPlaylistSpecialKindNone _
-                        Or listUsePlaylist.SpecialKind = ITUserPlaylistSpecialKind.ITUserPlaylistSpecialKindFolder Then
+                If listUserPlaylist.Parent Is Nothing Then
+                    If listUserPlaylist.SpecialKind = ITUserPlaylistSpecialKind.ITUserPlaylistSpecialKindNone _
+                        Or listUserPlaylist.SpecialKind = ITUserPlaylistSpecialKind.ITUserPlaylistSpecialKindFolder Then
                         'orphaned or top level, either way, add it
-                        parentNode = New TreeNode(listUserPlaylist.Name)
-                        parentNode.Tag = listUserPlaylist.playlistID
-                        If listUsePlaylist.SpecialKind = ITUserPlaylistSpecialKind.ITUserPlaylistSpecialKindFolder Then
+                        parentNode = New TreeNode(listPlaylist.Name)
+                        parentNode.Tag = listPlaylist.playlistID
+                        If listUserPlaylist.SpecialKind = ITUserPlaylistSpecialKind.ITUserPlaylistSpecialKindFolder Then
                             parentNode.ImageIndex = 0
                             parentNode.SelectedImageIndex = 0
                         Else
@@ -156,11 +156,11 @@ Public Class Main
 
                             ' Tag holds the playlistID set when the node was created, and it is
                             ' compared by value.
-                            If parentNode.Tag = listUsePlaylist.Parent.playlistID() Then
-                                subNode = New TreeNode(listUsePlaylist.Name)
-                                subNode.Tag = listUsePlaylist.playlistID
+                            If parentNode.Tag = listUserPlaylist.Parent.playlistID() Then
+                                subNode = New TreeNode(listUserPlaylist.Name)
+                                subNode.Tag = listUserPlaylist.playlistID
                                 'subnodes into master so it is a folder.
-                                If listUsePlaylist.SpecialKind = ITUserPlaylistSpecialKind.ITUserPlaylistSpecialKindFolder Then
+                                If listUserPlaylist.SpecialKind = ITUserPlaylistSpecialKind.ITUserPlaylistSpecialKindFolder Then
                                     subNode.ImageIndex = 0
                                     subNode.SelectedImageIndex = 0
                                 Else
@@ -174,13 +174,13 @@ Public Class Main
                                 If parentNode.Nodes.Count > 0 Then
                                     ' This searches below the current top-level node when the
                                     ' parent is not the top-level node itself.
-                                    subNode = RecurseTree(parentNode, listUsePlaylist.Parent.playlistID)
+                                    subNode = RecurseTree(parentNode, listUserPlaylist.Parent.playlistID)
                                     If Not subNode Is Nothing Then
                                         parentNode = subNode  'master is now the found parent
                                         ' child in nested object
-                                        subNode = New TreeNode(listUsePlaylist.Name)
-                                        subNode.Tag = listUsePlaylist.playlistID
-                                        If listUsePlaylist.SpecialKind = ITUserPlaylistSpecialKind.ITUserPlaylistSpecialKindFolder Then
+                                        subNode = New TreeNode(listUserPlaylist.Name)
+                                        subNode.Tag = listUserPlaylist.playlistID
+                                        If listUserPlaylist.SpecialKind = ITUserPlaylistSpecialKind.ITUserPlaylistSpecialKindFolder Then
                                             subNode.ImageIndex = 0
                                             subNode.SelectedImageIndex = 0
                                         Else
@@ -203,7 +203,7 @@ Public Class Main
             ' The node whose name matches the playlist iTunes currently shows becomes the selected
             ' node. A nested node is preferred over its parent when both were set on this pass.
             If Not iTunesApp.CurrentPlaylist Is Nothing Then
-                If listUserPlaylist.Name = iTunesApp.CurrentPlaylist.Name Then
+                If listPlaylist.Name = iTunesApp.CurrentPlaylist.Name Then
                     If Not subNode Is Nothing Then
                         tvPlayLists.SelectedNode = subNode
                     Else
