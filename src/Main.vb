@@ -416,7 +416,7 @@ Public Class Main
 
         '==============MAIN PROCESSING==============================
         Dim curTrack As IITTrack
-        Dim deadtrk As Double
+        Dim progress As Double
         Dim missingArtworkTracks(100) As IITTrack
         Dim newPlaylist As IITPlaylist
 
@@ -547,12 +547,12 @@ Public Class Main
                                 ' only so it can be shown. The same file is overwritten for every
                                 ' track displayed.
                                 myArtwork.SaveArtworkToFile(GetAppPath() & "tmp.jpg")
-                                Dim files1 As New System.IO.FileStream(GetAppPath() & "tmp.jpg", IO.FileMode.Open, IO.FileAccess.Read)
+                                Dim tmpStream As New System.IO.FileStream(GetAppPath() & "tmp.jpg", IO.FileMode.Open, IO.FileAccess.Read)
                                 Try
-                                    PictureBox1.Invoke(New MethodInvoker(Sub() PictureBox1.Image = New Bitmap(Image.FromStream(files1))))
-                                    files1.Close()
+                                    PictureBox1.Invoke(New MethodInvoker(Sub() PictureBox1.Image = New Bitmap(Image.FromStream(tmpStream))))
+                                    tmpStream.Close()
                                 Catch ex As Exception
-                                    files1.Close()
+                                    tmpStream.Close()
                                 End Try
                             Catch ex As Exception
                             End Try
@@ -626,8 +626,8 @@ Public Class Main
             ' 1000. For example, with 250 tracks and 249 left, (250 - 249) / 250 * 1000 = 4, which
             ' shows as 0.4 %. An empty playlist never reaches this line, because the loop above is
             ' skipped when numTracks is 0.
-            deadtrk = CDbl((TotalTracks - numTracks)) / CDbl(TotalTracks) * CDbl(1000)
-            worker.ReportProgress(CInt(deadtrk))
+            progress = CDbl((TotalTracks - numTracks)) / CDbl(TotalTracks) * CDbl(1000)
+            worker.ReportProgress(CInt(progress))
         Loop
 
 
