@@ -367,8 +367,6 @@ Public Class Main
 
                 Sources = iTunesApp.Sources()
                 playlist = Nothing
-                Dim fncNode As TreeNode
-                fncNode = Nothing
 
                 ToolStripProgressBar1.Value = 0
                 For i = 1 To Sources.Count
@@ -626,7 +624,7 @@ Public Class Main
             ' 1000. For example, with 250 tracks and 249 left, (250 - 249) / 250 * 1000 = 4, which
             ' shows as 0.4 %. An empty playlist never reaches this line, because the loop above is
             ' skipped when numTracks is 0.
-            progress = CDbl((TotalTracks - numTracks)) / CDbl(TotalTracks) * CDbl(1000)
+            progress = (TotalTracks - numTracks) / TotalTracks * 1000
             worker.ReportProgress(CInt(progress))
         Loop
 
@@ -647,13 +645,13 @@ Public Class Main
     ByVal e As ProgressChangedEventArgs) Handles BackgroundWorker1.ProgressChanged
         ToolStripProgressBar1.Value = e.ProgressPercentage
         ' This shows processed / total, using the same counters the worker updates.
-        ToolStripStatusLabel_TrackCountInfo.Text = CStr((TotalTracks - numTracks)) & " / " & CStr(TotalTracks) & " tracks"
+        ToolStripStatusLabel_TrackCountInfo.Text = (TotalTracks - numTracks) & " / " & TotalTracks & " tracks"
         ' Dividing by 10 turns tenths back into a percentage, so a bar value of 4 is shown as "0.4
         ' %".
-        ToolStripStatusLabel_Percentage.Text = Format(CDbl(ToolStripProgressBar1.Value / 10), "0.0") & " %"
+        ToolStripStatusLabel_Percentage.Text = Format(ToolStripProgressBar1.Value / 10, "0.0") & " %"
         ' {0,3:#0} rounds to a whole number and pads it to three characters, so a bar value of 537
         ' appears as "[ 54%]".
-        Me.Text = "[" & String.Format("{0,3:#0}", CDbl(ToolStripProgressBar1.Value / 10)) & "%] iArtworks 1.0"
+        Me.Text = "[" & String.Format("{0,3:#0}", ToolStripProgressBar1.Value / 10) & "%] iArtworks 1.0"
         AlbumInfo.Text = currAlbumInfo
         ArtistInfo.Text = currArtistInfo
         TitleInfo.Text = currTitleInfo
