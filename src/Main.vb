@@ -31,7 +31,7 @@ Public Class Main
 
 
     Private Sub iArtworks_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
-        Me.Text = "iArtworks 1.0"
+        Me.Text = "iArtworks " & VER
         ' If the detector cannot be created, the program still tries to connect to iTunes.
         Dim td As ITDETECTORLib.iTunesDetector = Nothing
         Try
@@ -651,7 +651,7 @@ Public Class Main
         ToolStripStatusLabel_Percentage.Text = Format(ToolStripProgressBar1.Value / 10, "0.0") & " %"
         ' {0,3:#0} rounds to a whole number and pads it to three characters, so a bar value of 537
         ' appears as "[ 54%]".
-        Me.Text = "[" & String.Format("{0,3:#0}", ToolStripProgressBar1.Value / 10) & "%] iArtworks 1.0"
+        Me.Text = "[" & String.Format("{0,3:#0}", ToolStripProgressBar1.Value / 10) & "%] iArtworks " & VER
         AlbumInfo.Text = currAlbumInfo
         ArtistInfo.Text = currArtistInfo
         TitleInfo.Text = currTitleInfo
@@ -693,7 +693,7 @@ Public Class Main
         ToolStripProgressBar1.Value = 0
         ProcessingFlag = 0
         Button_Proc.Text = "Start"
-        Me.Text = "iArtworks 1.0"
+        Me.Text = "iArtworks " & VER
         '===========================================
         If Not tvPlayLists.SelectedNode Is Nothing Then
             StoreNode = tvPlayLists.SelectedNode
